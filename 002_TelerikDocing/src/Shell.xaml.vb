@@ -56,8 +56,9 @@ Partial Public Class Shell
     End Sub
 
     <ImportingConstructor()>
-    Public Sub New()
+    Public Sub New(regionManager As IRegionManager)
         MyBase.New()
+        Me.regionManager = regionManager
         Me.InitializeComponent()
         Me.regionManager.RegisterViewWithRegion(RegionNames.MainContentRegion, GetType(View1))
     End Sub
