@@ -1,3 +1,5 @@
+Imports System.Globalization
+Imports System.Threading
 Imports System.Windows
 Imports System.Windows.Controls
 Imports Telerik.Windows.Controls
@@ -13,6 +15,10 @@ Public Class ShellTests
         Return CType(shell.FindName("mainContent"), ContentControl).Content
     End Function
 
+    Private Shared Function Busy(shell As TelerikDocing.Shell) As Boolean
+        Return CType(shell.FindName("MainContentBusyIndicator"), RadBusyIndicator).IsBusy
+    End Function
+
     <Fact>
     Public Sub StartShowsView1AndTheMenu()
         Dim shell = StartShell()
@@ -20,5 +26,45 @@ Public Class ShellTests
         Assert.IsType(Of TelerikDocing.View1)(MainContent(shell))
         Dim menu = CType(shell.FindName("RadTreeViewLeftMenu"), RadTreeView)
         Assert.Equal(Of Object)({"Item 1", "Location", "Employee"}, menu.Items.Cast(Of RadTreeViewItem)().Select(Function(item) item.Header))
+    End Sub
+
+    <Fact>
+    Public Sub Item1ShowsView1AgainAndSetsTheShortDatePattern()
+        Dim shell = StartShell()
+        PluginRuntime.Click("Location")
+        PluginRuntime.RunQueuedWork()
+        Thread.CurrentThread.CurrentCulture = CultureInfo.InvariantCulture
+
+        Assert.True(PluginRuntime.Click("Item 1"))
+
+        Assert.IsType(Of TelerikDocing.View1)(MainContent(shell))
+        Assert.Equal("dd-MMM-yyyy", CultureInfo.CurrentCulture.DateTimeFormat.ShortDatePattern)
+    End Sub
+
+    <Fact>
+    Public Sub LocationLoadsItsModuleOnceAndShowsView2()
+        Dim shell = StartShell()
+
+        PluginRuntime.Click("Location")
+        Assert.True(Busy(shell))
+        PluginRuntime.RunQueuedWork()
+        Assert.False(Busy(shell))
+        Assert.IsType(Of LocationModule.View2)(MainContent(shell))
+
+        PluginRuntime.Click("Location")
+        Assert.False(Busy(shell))
+        Assert.IsType(Of LocationModule.View2)(MainContent(shell))
+    End Sub
+
+    <Fact>
+    Public Sub EmployeeTurnsTheIndicatorOnThenShowsView3()
+        Dim shell = StartShell()
+
+        PluginRuntime.Click("Employee")
+        Assert.True(Busy(shell))
+        PluginRuntime.RunQueuedWork()
+
+        Assert.False(Busy(shell))
+        Assert.IsType(Of EmployeeModule.View3)(MainContent(shell))
     End Sub
 End Class
