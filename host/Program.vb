@@ -6,16 +6,14 @@ Imports System.Windows
 ''' </summary>
 Module Program
     Sub Main(args As String())
-        Dim app As Application = Nothing
-        Select Case args.FirstOrDefault()
-            Case "TelerikDocing"
-                app = New TelerikDocing.App()
-            Case "LocationModule"
-                app = New LocationModule.App()
-            Case Else
-                Console.Error.WriteLine("usage: host TelerikDocing|LocationModule")
-                Environment.Exit(2)
-        End Select
+        Dim apps As New Dictionary(Of String, Func(Of Application)) From {
+            {"TelerikDocing", Function() New TelerikDocing.App()},
+            {"LocationModule", Function() New LocationModule.App()}}
+        If args.Length = 0 OrElse Not apps.ContainsKey(args(0)) Then
+            Console.Error.WriteLine("usage: host TelerikDocing|LocationModule")
+            Environment.Exit(2)
+        End If
+        Dim app = apps(args(0))()
         PluginRuntime.Start(app)
         Console.Write(PluginRuntime.Screen())
         Dim header = Console.ReadLine()

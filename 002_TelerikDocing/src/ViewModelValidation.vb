@@ -23,7 +23,7 @@ Public Class ViewModelValidation
 
     Public ReadOnly Property HasErrors As Boolean Implements System.ComponentModel.INotifyDataErrorInfo.HasErrors
         Get
-            Return ErrorList.Values.Count > 0
+            Return ErrorList.Values.Any(Function(errors) errors.Count > 0)
         End Get
     End Property
 
@@ -50,8 +50,8 @@ Public Class ViewModelValidation
     ' Helper method for removing an error from the CurrentErrors collection and raising the 
     ' ErrorsChanged event for the specified property
     Protected Sub RemoveError(ByVal propertyName As String, ByVal strError As String)
-        ' Throws KeyNotFoundException if the property has no entry yet. Remove drops only the
-        ' first match, so a message added twice needs two calls.
+        ' Remove drops only the first match, so a message added twice needs two calls.
+        CheckErrorCollectionForProperty(propertyName)
         If ErrorList(propertyName).Contains(strError) Then
             ErrorList(propertyName).Remove(strError)
             RaiseErrorsChanged(propertyName)
