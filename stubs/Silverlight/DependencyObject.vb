@@ -18,7 +18,7 @@ Namespace System.Windows
             Dim path As String = Nothing
             Dim source = TryCast(Me, FrameworkElement)?.DataContext
             If source IsNot Nothing AndAlso Bindings.TryGetValue(dp.Name, path) Then CallByName(source, path, CallType.Set, value)
-            If dp.Metadata IsNot Nothing Then dp.Metadata.Callback(Me, New DependencyPropertyChangedEventArgs(value))
+            If dp.Metadata IsNot Nothing Then dp.Metadata.Callback(Me, New DependencyPropertyChangedEventArgs())
         End Sub
     End Class
 
@@ -51,11 +51,6 @@ Namespace System.Windows
     Public Delegate Sub PropertyChangedCallback(d As DependencyObject, e As DependencyPropertyChangedEventArgs)
 
     Public Class DependencyPropertyChangedEventArgs
-        Public ReadOnly Property NewValue As Object
-
-        Public Sub New(newValue As Object)
-            Me.NewValue = newValue
-        End Sub
     End Class
 
 End Namespace
