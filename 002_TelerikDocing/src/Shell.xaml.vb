@@ -22,7 +22,7 @@ Partial Public Class Shell
 
     ''' <summary>
     ''' Module names whose load was requested. A name is added when LoadModule is called, not when
-    ''' loading finishes, so each module is requested only once.
+    ''' loading finishes, so each module is requested only once. A failed load takes its name out again.
     ''' </summary>
     Private LoadedModuleList As New List(Of LoadedModule)
 
@@ -48,10 +48,15 @@ Partial Public Class Shell
     End Sub
 
     ''' <summary>
-    ''' Navigates to the view recorded in SelectedNode when the load was started.
+    ''' Navigates to the view recorded in SelectedNode when the load was started. After a failed load
+    ''' the module can be requested again; the error is left to the application's handler.
     ''' </summary>
     Private Sub ModuleManager_LoadModuleCompleted(ByVal sender As Object, ByVal e As LoadModuleCompletedEventArgs)
         MainContentBusyIndicator.IsBusy = False
+        If e.Error IsNot Nothing Then
+            LoadedModuleList.RemoveAll(Function(m) m.ModuleName = e.ModuleInfo.ModuleName)
+            Return
+        End If
         regionManager.RequestNavigate(RegionNames.MainContentRegion, SelectedNode)
     End Sub
 

@@ -2,6 +2,7 @@
 ' manager that "downloads" an on-demand module and initializes it through MEF on the dispatcher.
 Imports System.ComponentModel.Composition
 Imports System.ComponentModel.Composition.Hosting
+Imports System.Runtime.ExceptionServices
 Imports System.Windows
 Imports System.Windows.Markup
 Imports Microsoft.Practices.Prism.Modularity
@@ -53,6 +54,14 @@ Namespace Microsoft.Practices.Prism.Modularity
 
     Public Class LoadModuleCompletedEventArgs
         Inherits EventArgs
+        Public ReadOnly Property ModuleInfo As ModuleInfo
+        Public ReadOnly Property [Error] As Exception
+        Public Property IsErrorHandled As Boolean
+
+        Public Sub New(moduleInfo As ModuleInfo, [error] As Exception)
+            Me.ModuleInfo = moduleInfo
+            Me.Error = [error]
+        End Sub
     End Class
 
     Public Interface IModuleManager
@@ -82,11 +91,21 @@ Namespace Microsoft.Practices.Prism.Modularity
             Deployment.Current.Dispatcher.BeginInvoke(Sub() Load(info))
         End Sub
 
-        ''' <summary>The "download" is done: the module's assembly joins the catalog and the module is created through MEF.</summary>
+        ''' <summary>
+        ''' The "download" is done: the module's assembly joins the catalog and the module is created through MEF.
+        ''' A failure is reported through LoadModuleCompleted, then thrown unless a handler marked it handled.
+        ''' </summary>
         Private Sub Load(info As ModuleInfo)
-            aggregateCatalog.Catalogs.Add(New AssemblyCatalog(Type.GetType(info.ModuleType, True).Assembly))
-            container.GetExports(Of IModule, IDictionary(Of String, Object))().First(Function(m) m.Metadata("ModuleName") = info.ModuleName).Value.Initialize()
-            RaiseEvent LoadModuleCompleted(Me, New LoadModuleCompletedEventArgs())
+            Dim [error] As Exception = Nothing
+            Try
+                aggregateCatalog.Catalogs.Add(New AssemblyCatalog(Type.GetType(info.ModuleType, True).Assembly))
+                container.GetExports(Of IModule, IDictionary(Of String, Object))().First(Function(m) m.Metadata("ModuleName") = info.ModuleName).Value.Initialize()
+            Catch ex As Exception
+                [error] = ex
+            End Try
+            Dim e As New LoadModuleCompletedEventArgs(info, [error])
+            RaiseEvent LoadModuleCompleted(Me, e)
+            If [error] IsNot Nothing AndAlso Not e.IsErrorHandled Then ExceptionDispatchInfo.Capture([error]).Throw()
         End Sub
     End Class
 
