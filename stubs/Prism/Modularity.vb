@@ -22,7 +22,6 @@ Namespace Microsoft.Practices.Prism.Modularity
         Public Property ModuleName As String
         ''' <summary>The module class's assembly-qualified name.</summary>
         Public Property ModuleType As String
-        Public Property Ref As String
         Public Property InitializationMode As InitializationMode
     End Class
 
@@ -56,7 +55,6 @@ Namespace Microsoft.Practices.Prism.Modularity
         Inherits EventArgs
         Public ReadOnly Property ModuleInfo As ModuleInfo
         Public ReadOnly Property [Error] As Exception
-        Public Property IsErrorHandled As Boolean
 
         Public Sub New(moduleInfo As ModuleInfo, [error] As Exception)
             Me.ModuleInfo = moduleInfo
@@ -93,7 +91,7 @@ Namespace Microsoft.Practices.Prism.Modularity
 
         ''' <summary>
         ''' The "download" is done: the module's assembly joins the catalog and the module is created through MEF.
-        ''' A failure is reported through LoadModuleCompleted, then thrown unless a handler marked it handled.
+        ''' A failure is reported through LoadModuleCompleted, then thrown.
         ''' </summary>
         Private Sub Load(info As ModuleInfo)
             Dim [error] As Exception = Nothing
@@ -103,9 +101,8 @@ Namespace Microsoft.Practices.Prism.Modularity
             Catch ex As Exception
                 [error] = ex
             End Try
-            Dim e As New LoadModuleCompletedEventArgs(info, [error])
-            RaiseEvent LoadModuleCompleted(Me, e)
-            If [error] IsNot Nothing AndAlso Not e.IsErrorHandled Then ExceptionDispatchInfo.Capture([error]).Throw()
+            RaiseEvent LoadModuleCompleted(Me, New LoadModuleCompletedEventArgs(info, [error]))
+            If [error] IsNot Nothing Then ExceptionDispatchInfo.Capture([error]).Throw()
         End Sub
     End Class
 
