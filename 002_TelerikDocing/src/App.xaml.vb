@@ -43,9 +43,9 @@ Partial Public Class App
             Dim errorMsg As String = e.ExceptionObject.Message + e.ExceptionObject.StackTrace
             ' Double quotes become single quotes and each CR LF pair becomes the two characters
             ' \n, so the text stays inside the double-quoted script literal below.
-            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(Convert.ToChar(13) & Convert.ToChar(10), "\n")
+            errorMsg = errorMsg.Replace(""""c, "'"c).Replace(vbCrLf, "\n")
 
-            System.Windows.Browser.HtmlPage.Window.[Eval]("throw new Error(""Unhandled Error in Silverlight Application " + errorMsg + """);")
+            System.Windows.Browser.HtmlPage.Window.Eval("throw new Error(""Unhandled Error in Silverlight Application " + errorMsg + """);")
         Catch
         End Try
     End Sub
